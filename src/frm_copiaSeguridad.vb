@@ -437,7 +437,7 @@ Public Class frm_copiaSeguridad
     ''' Builds the manual name by removing "COPIA SEGURIDAD" from the title and lower-casing the
     ''' rest, and opens the PDF only when it exists.
     ''' </summary>
-    Private Sub BotonAyuda1_Click(sender As Object, e As EventArgs)
+    Private Sub BotonAyuda1_Click(sender As Object, e As EventArgs) Handles BotonAyuda1.Click
         If Not IO.File.Exists(Application.StartupPath & "\Manual_" + LCase(Replace(lblTitulo.Text, "COPIA SEGURIDAD", "")) + ".PDF") Then
         Else
             System.Diagnostics.Process.Start(Application.StartupPath & "\Manual_" + LCase(Replace(lblTitulo.Text, "COPIA SEGURIDAD", "")) + ".PDF")

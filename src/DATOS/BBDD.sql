@@ -8,7 +8,7 @@ INSERT INTO reparaciones VALUES (1, 7), (2, 3);
 CREATE TABLE tbl_incidencias (Programa TEXT, Usuario TEXT, Accion TEXT, Descripcion TEXT, Tipo INTEGER, Numero INTEGER, Fecha TEXT);
 -- Form size in use (Redimensionar) and colour scheme of each form (Colorear).
 CREATE TABLE tbl_dimensiones (ancho REAL, alto REAL);
-INSERT INTO tbl_dimensiones VALUES (816, 599);
+INSERT INTO tbl_dimensiones VALUES (808, 587);
 CREATE TABLE tbl_colores (formulario TEXT, indice INTEGER);
 -- Translations of the form's texts (Idiomas, ConfRegional).
 CREATE TABLE tbl_traducciones (CodIdioma TEXT, Texto TEXT, Traduccion TEXT);
