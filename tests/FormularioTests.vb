@@ -74,14 +74,17 @@ Public Class FormularioTests
 
     <Fact>
     Public Sub El_color_cambia_y_se_guarda()
+        Dim vl_color As Drawing.Color
         Using vl_frm As New frm_copiaSeguridad()
             vl_frm.Show()
-            Dim vl_color = vl_frm.BackColor
+            vl_color = vl_frm.BackColor
             CType(Control(vl_frm, "fr_Zoom2"), Button).PerformClick()
             Assert.NotEqual(vl_color, vl_frm.BackColor)
+            vl_color = vl_frm.BackColor
         End Using
         Using vl_frm As New frm_copiaSeguridad()
             vl_frm.Show()
+            Assert.Equal(vl_color, vl_frm.BackColor)
             Assert.NotNull(Ejecutar(IO.Path.Combine(Application.StartupPath, "BBDD.mdb"), "select indice from tbl_colores"))
         End Using
     End Sub
