@@ -10,7 +10,7 @@ Public Class FormularioTests
         IO.File.Delete(IO.Path.Combine(vl_dir, "DATOS", "ConfGeneral.mdb"))
         Ejecutar(IO.Path.Combine(vl_dir, "BBDD.mdb"), IO.File.ReadAllText(IO.Path.Combine(vl_sql, "BBDD.sql")))
         Ejecutar(IO.Path.Combine(vl_dir, "DATOS", "ConfGeneral.mdb"), IO.File.ReadAllText(IO.Path.Combine(vl_sql, "ConfGeneral.sql")) &
-                 "insert into ConfPuesto values (-1, '" & vl_dir & "/', 'BBDD', 'SI');")
+                 "insert into ConfPuesto values (-1, '" & vl_dir & "\', 'BBDD', 'SI');")
     End Sub
 
     Private Shared Function Ejecutar(archivo As String, sql As String) As Object
@@ -46,6 +46,17 @@ Public Class FormularioTests
             CType(Control(vl_frm, "bt_cancelar"), Button).PerformClick()
             Assert.True(Control(vl_frm, "frSeleccion").Visible)
             Assert.True(Control(vl_frm, "cmd_Salir").Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Restaurar_y_aceptar_cierra_con_la_base_del_directorio_de_trabajo()
+        Using vl_frm As New frm_copiaSeguridad()
+            vl_frm.Show()
+            CType(Control(vl_frm, "cmdRestaurarCopia"), Button).PerformClick()
+            CType(Control(vl_frm, "bt_aceptar"), Button).PerformClick()
+            Assert.Equal(DialogResult.OK, vl_frm.DialogResult)
+            Assert.False(vl_frm.Visible)
         End Using
     End Sub
 
