@@ -404,24 +404,26 @@ Public Class frm_copiaSeguridad
 
     ''' <summary>
     ''' Only fields longer than seven characters are checked, e.g. "10000001"; each must be strictly
-    ''' greater than the last number stored in configuration before its file is written. When
-    ''' neither field qualifies it returns False, which stops bt_aceptar_Click.
+    ''' greater than the last number stored in configuration, and fit an Integer, before its file is
+    ''' written. When neither field qualifies, either is rejected or a file cannot be written it
+    ''' returns False, which stops bt_aceptar_Click.
     ''' </summary>
     Public Function guardarNumeroFactura() As Boolean
         Dim vl_opc As Boolean = False
+        Dim vl_numero As Integer
         If txtNumFacInicial.Text.Length > 7 Then
-            If CLng(txtNumFacInicial.Text) > UltimoNumFactura() Then
-                crearArchivo(Application.StartupPath & "\Selbebex_numeroFactura.txt", CInt(txtNumFacInicial.Text))
+            If Integer.TryParse(txtNumFacInicial.Text, vl_numero) AndAlso vl_numero > UltimoNumFactura() Then
+                If Not crearArchivo(Application.StartupPath & "\Selbebex_numeroFactura.txt", vl_numero) Then Return False
                 vl_opc = True
             Else
                 vl_opc = False
                 MsgBox("El numero tiene que ser superior al último número utilizado", vbOKOnly + vbCritical + vbDefaultButton2, "Control de errores")
-
+                Return False
             End If
         End If
         If txtNumRectInicial.Text.Length > 7 Then
-            If CLng(txtNumRectInicial.Text) > UltimoNumRect() Then
-                crearArchivo(Application.StartupPath & "\Selbebex_numeroRect.txt", CInt(txtNumRectInicial.Text))
+            If Integer.TryParse(txtNumRectInicial.Text, vl_numero) AndAlso vl_numero > UltimoNumRect() Then
+                If Not crearArchivo(Application.StartupPath & "\Selbebex_numeroRect.txt", vl_numero) Then Return False
                 vl_opc = True
             Else
                 vl_opc = False
@@ -474,9 +476,9 @@ Public Class frm_copiaSeguridad
 
             Call ejecutoCopia()
 
-            Me.frInfo.Visible = True
-            Me.fm_boton.Visible = True
-            Me.frPidePassword.Visible = True
+            Me.frInfo.Visible = False
+            Me.fm_boton.Visible = False
+            Me.frPidePassword.Visible = False
             Me.frSeleccion.Visible = True
         ElseIf vg_opc = "RESTAURAR" Then
 
@@ -579,7 +581,7 @@ Public Class frm_copiaSeguridad
 
     ''' <summary>
     ''' Picks the manual file by the upper-cased database name; Process.Start opens it with the
-    ''' file's associated program.
+    ''' file's associated program. Any other name has no manual, so nothing opens.
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
@@ -590,7 +592,7 @@ Public Class frm_copiaSeguridad
             vl_nombremanual = "ManCopiSegu_SYR.pdf"
         End If
 
-        Process.Start(vl_nombremanual)
+        If vl_nombremanual <> "" Then Process.Start(vl_nombremanual)
 
     End Sub
 

@@ -54,6 +54,15 @@ Public Class FormularioTests
         Using vl_frm As New frm_copiaSeguridad()
             vl_frm.Show()
             CType(Control(vl_frm, "cmdRestaurarCopia"), Button).PerformClick()
+            ' Each rejected number shows a message box; the timer answers it as a user would.
+            Using vl_reloj As New Timer With {.Interval = 200, .Enabled = True}
+                AddHandler vl_reloj.Tick, Sub() Application.OpenForms.OfType(Of Form)().Last(Function(f) f.Modal).Close()
+                Control(vl_frm, "txtNumFacInicial").Text = "1000010x"
+                Assert.False(vl_frm.guardarNumeroFactura())
+                Control(vl_frm, "txtNumFacInicial").Text = "10000050"
+                Control(vl_frm, "txtNumRectInicial").Text = "20000020"
+                Assert.False(vl_frm.guardarNumeroFactura())
+            End Using
             CType(Control(vl_frm, "bt_aceptar"), Button).PerformClick()
             Assert.Equal(DialogResult.OK, vl_frm.DialogResult)
             Assert.False(vl_frm.Visible)
