@@ -56,7 +56,7 @@ Public Class FormularioTests
             CType(Control(vl_frm, "cmdRestaurarCopia"), Button).PerformClick()
             ' Each rejected number shows a message box; the timer answers it as a user would.
             Using vl_reloj As New Timer With {.Interval = 200, .Enabled = True}
-                AddHandler vl_reloj.Tick, Sub() Application.OpenForms.OfType(Of Form)().Last(Function(f) f.Modal).Close()
+                AddHandler vl_reloj.Tick, Sub() Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Modal)?.Close()
                 Control(vl_frm, "txtNumFacInicial").Text = "1000010x"
                 Assert.False(vl_frm.guardarNumeroFactura())
                 Control(vl_frm, "txtNumFacInicial").Text = "10000050"
