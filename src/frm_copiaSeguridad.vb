@@ -290,7 +290,7 @@ Public Class frm_copiaSeguridad
     ''' <summary>
     ''' Rebuilds vg_conexion_ad around vg_conexion, so it works the same whichever constructor ran.
     ''' </summary>
-    Private Sub frmselbebex_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frm_copiaSeguridad_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         vg_conexion_ad = New Utilidades.ConexionBD(vg_conexion)
 
