@@ -416,7 +416,6 @@ Public Class frm_copiaSeguridad
                 If Not crearArchivo(Application.StartupPath & "\Selbebex_numeroFactura.txt", vl_numero) Then Return False
                 vl_opc = True
             Else
-                vl_opc = False
                 MsgBox("El numero tiene que ser superior al último número utilizado", vbOKOnly + vbCritical + vbDefaultButton2, "Control de errores")
                 Return False
             End If
