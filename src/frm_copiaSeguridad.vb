@@ -439,8 +439,7 @@ Public Class frm_copiaSeguridad
     ''' rest, and opens the PDF only when it exists.
     ''' </summary>
     Private Sub BotonAyuda1_Click(sender As Object, e As EventArgs) Handles BotonAyuda1.Click
-        If Not IO.File.Exists(Application.StartupPath & "\Manual_" + LCase(Replace(lblTitulo.Text, "COPIA SEGURIDAD", "")) + ".PDF") Then
-        Else
+        If IO.File.Exists(Application.StartupPath & "\Manual_" + LCase(Replace(lblTitulo.Text, "COPIA SEGURIDAD", "")) + ".PDF") Then
             System.Diagnostics.Process.Start(Application.StartupPath & "\Manual_" + LCase(Replace(lblTitulo.Text, "COPIA SEGURIDAD", "")) + ".PDF")
         End If
     End Sub
